@@ -257,8 +257,9 @@ Partial Public Class TextWork
                 '##########################################################
             Next
         Else '全データの結合しない場合
-            ' Without layout, every text is written regardless of its sheet, and sArrayAll is not
-            ' filled.
+            ' Without layout, every text is written regardless of its sheet. sArrayAll only takes
+            ' the guide lines below and is not written.
+            ReDim sArrayAll(Hairetsu.MaxSheetNum - 1, 0)
             For i = 0 To UBound(Hairetsu.MakeEachText)
                 sMoji = Hairetsu.MakeEachText(i).Contains
                 tXstart = (Hairetsu.MakeEachText(i).Axis.ptX / Hairetsu.dScale)

@@ -262,8 +262,9 @@ Partial Public Class TextWork
             Next
         Else
 
-            ' Without a layout, every text is placed regardless of sheet and nothing is added to
-            ' the file rows.
+            ' Without a layout, every text is placed regardless of sheet. The file rows only take
+            ' the guide lines below and are not written.
+            ReDim sArrayAll(MaxSheetNum - 1, 0)
             For I = 0 To UBound(MakeEachText)
                 TextH = sTextH / AcadScl
                 Dim ptX = MakeEachText(I).Axis.ptX / dScale + returnPnt(0)
