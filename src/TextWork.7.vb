@@ -111,9 +111,7 @@ Partial Public Class TextWork
                 y2 = y1
 
                 If y2 <= JoEach Then
-                    x1 = x1
                     y1 = y1 + JoEdgPrpY
-                    x2 = x2
                     y2 = y1
                     If kk = -1 Then
                         LastBack = UBound(sArrayJ)
@@ -169,8 +167,6 @@ Partial Public Class TextWork
                     End If
                 ElseIf y2 < JoEach Then
                     kkk = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
-                    x1 = x1
-                    y1 = y1
                     x3 = x1
                     y3 = JoEach + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                     '上に空白が出来る場合
@@ -185,13 +181,10 @@ Partial Public Class TextWork
                     End If
 
                     x1 = x1 + RtrnPtch
-                    y1 = y2 + JoEdgPrpY
                     y2 = y2 + JoEdgPrpY
 
-                    x1 = x1
                     y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
-                    y2 = y2
                     If kk = -1 Then
                         LastBack = UBound(sArrayJ)
                         sArrayJ(LastBack) = "" & x1 & " " & y1 & " " & x2 & " " & y2
@@ -226,9 +219,6 @@ Partial Public Class TextWork
             ElseIf RtrnPtch = -1 Then
                 If Not (y1 < JoEach) Then
                     If y2 < JoEach Then
-                        kkk = y2 * -1 - JoEach * -1
-                        x1 = x1
-                        y1 = y1
                         x3 = x1
                         y3 = JoEach + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                         If kk = -1 Then
@@ -261,7 +251,6 @@ Partial Public Class TextWork
                 y2 = y0 + Hairetsu.stTable(i).Hrate(Hairetsu.stTable(i).stCell(j).stHome.EnEdg.Y) * Hairetsu.RowHeight / Hairetsu.dScale * -1
 
                 If y1 < JoEach Then
-                    x1 = x1
                     y1 = y1 + JoEdgPrpY
                     x2 = x1
                     y2 = y2 + JoEdgPrpY
@@ -277,14 +266,10 @@ Partial Public Class TextWork
                 ElseIf y2 < JoEach Then
                     kkk = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
 
-                    x1 = x1
-                    y1 = y2 + JoEdgPrpY
                     y2 = y2 + JoEdgPrpY
 
-                    x1 = x1
                     y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
-                    y2 = y2
                     If kk = -1 Then
                         LastBack = UBound(sArrayJ)
                         sArrayJ(LastBack) = "" & x1 & " " & y1 & " " & x2 & " " & y2

@@ -2,7 +2,7 @@ Public Class TextWorkTests
 
     <Fact>
     Sub TextIn_ReadsScaleTextTypeAndLineWeightOfJwcadFile()
-        Dim folder As String = NewFolder()
+        NewFolder()
         Call New TextWork().TextIn()
         'lg1 picks hs part 1 (100); cn4 picks the fourth value of the four lines after hs
         Assert.Equal(1 / 100, dScale, 9)
