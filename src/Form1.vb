@@ -1,6 +1,6 @@
 Public Class Form1
 
-    '画面の設定をHairetsuへ書き、Wordを読む（読めなかったときFalse）
+    '画面の設定をHairetsuへ書き、Wordを読む（読めなかったときFalse：GetWordが中止を告げたので終了する）
     Private Function ReadWord() As Boolean
         LayoutFlg = chkLayout.Checked
         CollumnNum = CInt(nudCollumn.Value)
@@ -26,7 +26,7 @@ Public Class Form1
 
     'Jw_cadの外部変形：JWC_TEMP.TXTを読み、書き戻して終了する
     Private Sub btnJwOut_Click(sender As Object, e As EventArgs) Handles btnJwOut.Click
-        If Not ReadWord() Then Exit Sub
+        If Not ReadWord() Then End
         dScale = 0
         Dim tw As New TextWork
         tw.TextIn()
@@ -43,7 +43,7 @@ Public Class Form1
 
     'AutoCADへ作図する（画面は開いたまま）
     Private Sub btnAcadOut_Click(sender As Object, e As EventArgs) Handles btnAcadOut.Click
-        If Not ReadWord() Then Exit Sub
+        If Not ReadWord() Then End
         dScale = AcadScl
         StrWidth = sTextH
         StrHeight = sTextH
