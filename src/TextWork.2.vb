@@ -123,8 +123,8 @@ Partial Public Class TextWork
                 If Hairetsu.stTable(i).SheetNum = Hairetsu.OutputShtNum Then
                     sPstnNum = Hairetsu.stTable(i).PstnNum
                     sRowTxt = Hairetsu.stTable(i).RowTxtAll
-                    Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                     If sPstnNum <> -1 And sRowTxt <> "" Then
+                        Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                         ReDim LineX(UBound(Hairetsu.stTable(i).stCell))
                         ReDim LineY(UBound(Hairetsu.stTable(i).stCell))
                         ' A table spanning CollumnNum columns gets dwidth -1. Otherwise dwidth is
@@ -165,8 +165,8 @@ Partial Public Class TextWork
                     If Hairetsu.stTable(i).SheetNum = sheetno Then
                         sPstnNum = Hairetsu.stTable(i).PstnNum
                         sRowTxt = Hairetsu.stTable(i).RowTxtAll
-                        Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                         If (sPstnNum <> -1 And sRowTxt <> "") Then
+                            Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                             ReDim LineX(UBound(Hairetsu.stTable(i).stCell))
                             ReDim LineY(UBound(Hairetsu.stTable(i).stCell))
                             If Hairetsu.stTable(i).ClmnCnt = Hairetsu.CollumnNum Then
@@ -204,8 +204,8 @@ Partial Public Class TextWork
                 If Hairetsu.OutputShtNum > 1 Then
                     If Hairetsu.stTable(i).SheetNum = Hairetsu.OutputShtNum - 1 Then
                         sPstnNum = Hairetsu.stTable(i).PstnNum
-                        Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                         If sPstnNum <> -1 Then
+                            Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                             ReDim LineX(UBound(Hairetsu.stTable(i).stCell))
                             ReDim LineY(UBound(Hairetsu.stTable(i).stCell))
                             If Hairetsu.stTable(i).ClmnCnt = Hairetsu.CollumnNum Then
@@ -231,8 +231,8 @@ Partial Public Class TextWork
                     For sheetno = 2 To Hairetsu.MaxSheetNum
                         If Hairetsu.stTable(i).SheetNum = sheetno - 1 Then
                             sPstnNum = Hairetsu.stTable(i).PstnNum
-                            Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                             If sPstnNum <> -1 Then
+                                Hairetsu.stTable(i).ClmnCnt = Hairetsu.MakeEachText(sPstnNum).ClmnCnt
                                 ReDim LineX(UBound(Hairetsu.stTable(i).stCell))
                                 ReDim LineY(UBound(Hairetsu.stTable(i).stCell))
                                 If Hairetsu.stTable(i).ClmnCnt = Hairetsu.CollumnNum Then

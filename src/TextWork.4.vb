@@ -109,9 +109,9 @@ Partial Public Class TextWork
                 If stTable(I).SheetNum = OutputShtNum Then
                     PstnNum = stTable(I).PstnNum
                     RowTxt = stTable(I).RowTxtAll
-                    stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
 
                     If PstnNum <> -1 And RowTxt <> "" Then
+                        stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                         ReDim LineX(UBound(stTable(I).stCell))
                         ReDim LineY(UBound(stTable(I).stCell))
 
@@ -156,9 +156,9 @@ Partial Public Class TextWork
                     If stTable(I).SheetNum = J Then
                         PstnNum = stTable(I).PstnNum
                         RowTxt = stTable(I).RowTxtAll
-                        stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
 
                         If PstnNum <> -1 And RowTxt <> "" Then
+                            stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                             ReDim LineX(UBound(stTable(I).stCell))
                             ReDim LineY(UBound(stTable(I).stCell))
 
@@ -203,8 +203,8 @@ Partial Public Class TextWork
                     If stTable(I).SheetNum = OutputShtNum - 1 Then
                         Dim PstnNum As Integer
                         PstnNum = stTable(I).PstnNum
-                        stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                         If PstnNum <> -1 Then
+                            stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                             ReDim LineX(UBound(stTable(I).stCell))
                             ReDim LineY(UBound(stTable(I).stCell))
 
@@ -234,8 +234,8 @@ Partial Public Class TextWork
                         If stTable(I).SheetNum = J2 - 1 Then
                             Dim PstnNum As Integer
                             PstnNum = stTable(I).PstnNum
-                            stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                             If PstnNum <> -1 Then
+                                stTable(I).ClmnCnt = MakeEachText(PstnNum).ClmnCnt
                                 ReDim LineX(UBound(stTable(I).stCell))
                                 ReDim LineY(UBound(stTable(I).stCell))
 

@@ -13,8 +13,8 @@ Partial Public Class TextWork
         Dim k As Integer
         Dim l As Integer
         Dim m As Integer
-        Dim NgRight As Single
-        Dim NgTop As Single
+        Dim NgRight As Double
+        Dim NgTop As Double
         '---標高・寸法定数---
         Dim o As Single '小数部分
         Dim Hyoukou As Double

@@ -24,8 +24,8 @@ Partial Public Class TextWork
         y0 = Hairetsu.MakeEachText(CInt(num)).Axis.ptY / Hairetsu.dScale * -1 + ((Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp + Hairetsu.StrHeight) / Hairetsu.dScale + returnPnt(1)
 
         Dim kkk As Double
-        Dim GyouBuff As Single
-        Dim GyouNumber As Single
+        Dim GyouBuff As Double
+        Dim GyouNumber As Double
 
         If RtrnPtch = -1 Or RtrnPtch = -2 Then
             If Hairetsu.ZuwakuType = 0 Then

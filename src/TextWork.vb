@@ -176,8 +176,8 @@ Partial Public Class TextWork
                 llid = 1
             End If
         Next
-        ' llid is set by either an lg or an hs line, so this passes if either exists.
-        If llid = 0 Then
+        ' The text sizes are read from the hs line, so there must be one.
+        If sFindhs = "" Then
             MessageBox.Show("JWW書き出しデータに問題があります。", "読み込みエラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If

@@ -563,7 +563,7 @@ ExitWhile1:
 
         With myApp.ActiveWindow
             LastPageNumbers = .ActivePane.Pages.Count()
-            ' Capacity assumes no more than 80 lines per page on average.
+            ' Capacity starts at 80 lines per page and grows when the pages hold more.
             ReDim HeightBox(LastPageNumbers * LineNotMinCnt)
             For Each myPage In .ActivePane.Pages
                 For Each myFR In myPage.Rectangles
@@ -571,6 +571,7 @@ ExitWhile1:
                     ' the line list.
                     If myFR.RectangleType = Word.WdRectangleType.wdTextRectangle Then
                         For Each myLn In myFR.Lines
+                            If k > UBound(HeightBox) Then ReDim Preserve HeightBox(k + LineNotMinCnt)
                             HeightBox(k) = CStr(myLn.Range.Text)
                             k = k + 1
                         Next
@@ -587,6 +588,7 @@ ExitWhile1:
                        MessageBoxButtons.OK, MessageBoxIcon.Warning)
             CndMode_Word = -1
             Application.Exit()
+            Exit Sub
         End If
 
         Dim GetAllData(UBound(HeightBox)) As String
@@ -630,11 +632,12 @@ ExitWhile1:
 
             If (i = 0 And GetEachData(UBound(GetEachData) - k) = "") Then
             Else
-                rlt(i) = GetEachData(UBound(GetEachData) - k)
+                rlt(k) = GetEachData(UBound(GetEachData) - i)
                 k = k + 1
             End If
 
         Next
+        ReDim Preserve rlt(k - 1)
 
         k = 0
         ChkList.Clear()
@@ -682,6 +685,7 @@ ExitWhile1:
                 MessageBox.Show("テキストが未入力の表があります。" + vbCrLf + _
                             "表にテキストが無い場合は正しく読み込むことができません。", "エラー", _
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
+                stTable(j2).PstnNum = -1
 
             Else
 

@@ -25,6 +25,11 @@ Public Class WordWorkTests
         Assert.Equal(1, c.Algnmnt) 'centred
         Assert.Equal({"Fc24", "スランプ18"}, t0.stCell.Single(Function(x) x.Text(0) = "Fc24").Text)
         Assert.Equal(10, t0.stCell.Length)
+
+        'a page of more than 80 lines keeps every line
+        OpenInWord(P(Enumerable.Range(0, 100).Select(Function(n) "行" & n).ToArray()))
+        Call New WordWork().GetWord()
+        Assert.Equal(Enumerable.Range(0, 100).Select(Function(n) "行" & n), GetEachText)
     End Sub
 
 End Class
