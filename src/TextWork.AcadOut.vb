@@ -14,14 +14,7 @@ Partial Public Class TextWork
     ''' </summary>
     Public Sub AcadOut()
         'Acadに文字を出力する
-        Dim CoM As Object
-        ReDim CoM(0)
-        Dim Hantenn1(0) As Object
-        Dim m1(15) As Double
-        Dim m2(3) As Double
-        Dim Kaku As Double
         Dim DeltaPos As Double
-        Kaku = Math.Atan(1)
         ' GetObject with no path attaches to an already running AutoCAD and raises an error if
         ' none is running.
         acadApp = GetObject(, "AutoCAD.Application")

@@ -10,10 +10,8 @@ Partial Public Class TextWork
         '**********************************
         '    変数の定義と初期化
         '**********************************
-        Dim sData(15) As Double              'Double型データ
         ' TextOut rebuilds sArrayJ and writes it to sFilePathJ. When LayoutFlg is set it also
         ' fills sArrayAll, with one row per sheet, and writes it to sFilePathAll.
-        Dim iX(3) As Double                  '座標取得配列
         Dim sMoji As String
         Dim tXstart As Double, tYstart As Double
         Dim dwidth As Double

@@ -31,9 +31,7 @@ Partial Public Class TextWork
 
         Dim iPos(15) As Integer '文字位置
         Dim sLyrScPrt(15) As String '切り出し文字列
-        Dim iLenScString As Integer
         Dim i As Integer
-        iLenScString = sLayerScale.Length
 
         '空白文字位置取得
         i = 0
@@ -62,9 +60,7 @@ Partial Public Class TextWork
 
         Dim iPos(9) As Integer '文字位置
         Dim sLyrScPrt(9) As String '切り出し文字列
-        Dim iLenScString As Integer
         Dim i As Integer
-        iLenScString = sLayerScale.Length
 
         '空白文字位置取得
         i = 0
@@ -89,9 +85,7 @@ Partial Public Class TextWork
 
         Dim iPos(9) As Integer '文字位置
         Dim sLyrScPrt(9) As String '切り出し文字列
-        Dim iLenScString As Integer
         Dim i As Integer
-        iLenScString = sLayerScale.Length
 
         '空白文字位置取得
         i = 0
@@ -117,26 +111,22 @@ Partial Public Class TextWork
         'テキスト取り込み
 
         '設定ファイル読み込み
-        Dim fs As System.IO.StreamReader
         Dim sLin As String
         Dim itmNumJ As Integer
         Dim iC As Integer
         Dim iR As Integer
         Dim iNexth As Integer
         Dim lskpd As String = ""
-        Dim llid As Integer
         Dim sFindhs As String = ""
         Dim iNumhs As Integer
         Dim sVal As Object
         Dim dFilExtndPrp(15) As Double
         Dim iFilExtndPrp(15) As Integer
         Dim iPrpMax As Integer
-        Dim iExtndPrp(3) As Integer
 
         '各種文字情報は Nextから見る
         Hairetsu.sArrayJ = System.IO.File.ReadAllLines(Hairetsu.sFilePathJ, System.Text.Encoding.Default)
 
-        llid = 0
         itmNumJ = UBound(Hairetsu.sArrayJ)
         ' If several lg lines exist, the last one wins; only its final character is used.
         For iR = 0 To itmNumJ
@@ -144,7 +134,6 @@ Partial Public Class TextWork
             '参照スケール
             If Microsoft.VisualBasic.Left(sLin, 2) = "lg" Then
                 lskpd = Microsoft.VisualBasic.Right(sLin, 1)
-                llid = 1
             End If
         Next
         ' One hex digit picks the hs column, e.g. "c" selects part 12. With no lg line, Val("")
@@ -173,7 +162,6 @@ Partial Public Class TextWork
                 ' angle and color, in that order.
                 sFindhs = sLin
                 iNexth = iR
-                llid = 1
             End If
         Next
         ' The text sizes are read from the hs line, so there must be one.

@@ -28,7 +28,6 @@ Public Class WordWork
         Dim p As Integer
         Dim q As Integer
 
-        Dim strbr As New System.Text.StringBuilder
 
         Dim size1 As Integer
         Dim size2 As Integer
@@ -78,7 +77,6 @@ Public Class WordWork
         Dim ColMax As Integer
         Dim intTemp As Integer
         Dim FlgOut As Integer
-        Dim TxtSum As Integer
         Dim str As String
         Dim AllRowCnt As Integer
         Dim TmpBai As Integer
@@ -698,7 +696,6 @@ ExitWhile1:
                     ' table to one match.
                     PosCheck = "^%"
 
-                    TxtSum = (stTable(j2).RowTxtAll.Length) / 2
                     TmpSt2 = "%" & Microsoft.VisualBasic.Left(stTable(j2).RowTxtAll, 20)
                     TmpSt = "%" & Microsoft.VisualBasic.Left(stTable(j2).RowTxtAll, 10)
                     str = "%" & Microsoft.VisualBasic.Left(stTable(j2).RowTxtAll, 3)
