@@ -312,7 +312,7 @@ Partial Public Class TextWork
             ' column at the end, which the line loops below fill.
             For I = 1 To MaxSheetNum
                 Dim IndexNo As Integer
-                IndexNo = sArrayAll.GetLength(1) - 1 + 1
+                IndexNo = sArrayAll.GetLength(1)
                 ReDim Preserve sArrayAll(MaxSheetNum - 1, IndexNo)
                 sArrayAll(I - 1, IndexNo) = "補助線"
                 ReDim Preserve sArrayAll(MaxSheetNum - 1, IndexNo + 1)

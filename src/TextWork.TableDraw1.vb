@@ -156,9 +156,7 @@ Partial Public Class TextWork
             enBaseY = stBaseY
             ' With no Else, a cell lying wholly before JoEach writes no top line in this mode.
             If stBaseY < JoEach Then
-                stBaseX = stBaseX
                 stBaseY = stBaseY + JoEdgPrpY   'This is for () return
-                enBaseX = enBaseX
                 enBaseY = stBaseY
                 If kk = -1 Then
                     LastBack = UBound(sArrayJ)
@@ -170,9 +168,7 @@ Partial Public Class TextWork
                     ReDim Preserve sArrayAll(MaxSheetNum - 1, LastBack + 1)
                 End If
             ElseIf enBaseY1 < JoEach Then   'House右側
-                stBaseX = stBaseX
                 stBaseY = stBaseY + JoEdgPrpY  'This is for () return
-                enBaseX = enBaseX
                 enBaseY = stBaseY
                 If stBaseY > TopMargin / dScale * -1 Then 'TopMarginより小さいならば、栞を書き入れない。(Pitchだけ変更)
                 Else
@@ -225,8 +221,6 @@ Partial Public Class TextWork
                 ' With JoEach -100, RowHeight 8 and dScale 1 that point is -102, so a bottom at
                 ' -110 gives 8.
                 bpYDfrnc = (enBaseY * -1 - (JoEach - RowHeight * 0.25 / dScale) * -1)
-                stBaseX = stBaseX
-                stBaseY = stBaseY
                 enBaseX1 = stBaseX
                 enBaseY1 = JoEach + RowHeight * sUpBmExtndPrp / dScale
                 If kk = -1 Then
@@ -285,8 +279,6 @@ Partial Public Class TextWork
                 ' * sUpBmExtndPrp / dScale.
                 If enBaseY < JoEach Then
                     bpYDfrnc = (enBaseY * -1 - JoEach * -1)
-                    stBaseX = stBaseX
-                    stBaseY = stBaseY
                     enBaseX1 = stBaseX
                     enBaseY1 = JoEach + RowHeight * sUpBmExtndPrp / dScale
                     If kk = -1 Then
@@ -319,7 +311,6 @@ Partial Public Class TextWork
             enBaseY = basptY + stTable(i).Hrate(stTable(i).stCell(j).stHome.EnEdg.Y) * RowHeight / dScale * -1
             ' As with the top line, a left edge wholly before JoEach is not written in this mode.
             If stBaseY < JoEach Then
-                stBaseX = stBaseX
                 stBaseY = stBaseY + JoEdgPrpY   'This is for () return
                 enBaseX = stBaseX
                 enBaseY = enBaseY + JoEdgPrpY   'This is for () return
@@ -468,7 +459,6 @@ Partial Public Class TextWork
                 stBaseY = moji3.ptY - (ii1 * RowHeight + AbroadDir * RowHeight) / dScale
                 ' Lines before JoEach are left out; only moved lines are written.
                 If stBaseY < JoEach Then
-                    stBaseX = stBaseX
                     stBaseY = stBaseY + JoEdgPrpY
                     If kk = -1 Then
                         LastBack1 = UBound(sArrayJ)

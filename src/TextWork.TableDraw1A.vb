@@ -174,9 +174,7 @@ Partial Public Class TextWork
             ' With -2, only cells below the limit, or straddling it, produce a top line. A cell
             ' fully above the limit draws nothing here.
             If By < NgRight Then
-                Bx = Bx
                 By = By + NgTop
-                Ex = Ex
                 Ey = By
                 If kk = -1 Then
                     StartPoint(0) = Bx : StartPoint(1) = By : StartPoint(2) = 0#
@@ -189,9 +187,7 @@ Partial Public Class TextWork
                 End If
 
             ElseIf Eyy < NgRight Then
-                Bx = Bx
                 By = By + NgTop
-                Ex = Ex
                 Ey = By
                 ' For a straddling cell under -2, only the lifted copy is drawn, and only at or
                 ' below the top margin.
@@ -246,8 +242,6 @@ Partial Public Class TextWork
                 ' limit. With Ey = -290, NgRight = -276, RowHeight = 8 and dScale = 1 it is 290 -
                 ' 278 = 12, and that length is carried into the continuation in the next column.
                 Hyoukou = Ey * -1 - (NgRight - RowHeight * 0.25 / dScale) * -1
-                Bx = Bx
-                By = By
                 Exx = Bx
                 ' The in-place part stops above NgRight by RowHeight * sUpBmExtndPrp, not at the
                 ' cell bottom.
@@ -311,8 +305,6 @@ Partial Public Class TextWork
             If By >= NgRight Then
                 If Ey < NgRight Then
                     Hyoukou = Ey * -1 - (NgRight * -1)
-                    Bx = Bx
-                    By = By
                     Exx = Bx
                     Eyy = NgRight + RowHeight * sUpBmExtndPrp / dScale
                     If kk = -1 Then
@@ -347,7 +339,6 @@ Partial Public Class TextWork
             ' With -2, a left line that is fully above the limit draws nothing. A straddling line
             ' draws only its continuation part.
             If By < NgRight Then
-                Bx = Bx
                 By = By + NgTop
                 Ex = Bx
                 Ey = Ey + NgTop
@@ -424,7 +415,7 @@ Partial Public Class TextWork
             ' Each line is tested on its own, so one cell's lines can be split between two
             ' columns.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = (CStr(stTable(i).stCell(j).Text(k)))
+                Dim aa As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
@@ -463,7 +454,7 @@ Partial Public Class TextWork
         ElseIf RtrnPtch = -1 Then
             ' With -1, text lines below the limit are dropped.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = (CStr(stTable(i).stCell(j).Text(k)))
+                Dim aa As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
@@ -488,11 +479,10 @@ Partial Public Class TextWork
             xx = x0 + stTable(i).Ptch(stTable(i).stCell(j).stHome.StEdg.X - 1) * MmPerPnt / dScale
             yy = y0 + stTable(i).Hrate(stTable(i).stCell(j).stHome.StEdg.Y - 1) * RowHeight / dScale * -1
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = (CStr(stTable(i).stCell(j).Text(k)))
+                Dim aa As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
-                    x = x
                     y = y + NgTop
                     If kk = -1 Then
                         TextPoint(0) = x : TextPoint(1) = y
@@ -510,7 +500,7 @@ Partial Public Class TextWork
             ' Any other RtrnPtch draws every line in place, straight into model space, whatever kk
             ' is.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = (CStr(stTable(i).stCell(j).Text(k)))
+                Dim aa As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 '*************************************************

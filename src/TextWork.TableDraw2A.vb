@@ -121,9 +121,7 @@ Partial Public Class TextWork
                 y2 = y1
 
                 If y2 <= GyouBuff Then
-                    x1 = x1
                     y1 = y1 + GyouNumber
-                    x2 = x2
                     y2 = y1
                     If kk = -1 Then
                         StartPoint(0) = x1
@@ -191,8 +189,6 @@ Partial Public Class TextWork
                     End If
                 ElseIf y2 < GyouBuff Then
                     kkk = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
-                    x1 = x1
-                    y1 = y1
                     x3 = x1
                     y3 = GyouBuff + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                     '上に空白が出来る場合
@@ -214,10 +210,8 @@ Partial Public Class TextWork
                     y1 = y2 + GyouNumber
                     y2 = y2 + GyouNumber
 
-                    x1 = x1
                     y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
-                    y2 = y2
                     If kk = -1 Then
                         StartPoint(0) = x1
                         StartPoint(1) = y1
@@ -265,8 +259,6 @@ Partial Public Class TextWork
                 If Not (y1 < GyouBuff) Then
                     If y2 < GyouBuff Then
                         kkk = y2 * -1 - GyouBuff * -1
-                        x1 = x1
-                        y1 = y1
                         x3 = x1
                         y3 = GyouBuff + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                         If kk = -1 Then
@@ -307,7 +299,6 @@ Partial Public Class TextWork
                 y2 = y0 + Hairetsu.stTable(i).Hrate(Hairetsu.stTable(i).stCell(j).stHome.EnEdg.Y) * Hairetsu.RowHeight / Hairetsu.dScale * -1
 
                 If y1 < GyouBuff Then
-                    x1 = x1
                     y1 = y1 + GyouNumber
                     x2 = x1
                     y2 = y2 + GyouNumber
@@ -327,14 +318,11 @@ Partial Public Class TextWork
                 ElseIf y2 < GyouBuff Then
                     kkk = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
 
-                    x1 = x1
                     y1 = y2 + GyouNumber
                     y2 = y2 + GyouNumber
 
-                    x1 = x1
                     y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
-                    y2 = y2
                     If kk = -1 Then
                         StartPoint(0) = x1
                         StartPoint(1) = y1

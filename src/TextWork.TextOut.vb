@@ -96,7 +96,7 @@ Partial Public Class TextWork
                 ' one. Each sheet's copy lands in its own column. The blank cells this leaves in
                 ' other rows are skipped when the combined file is written, so every sheet keeps
                 ' append order.
-                n = sArrayAll.GetLength(1) - 1 + 1
+                n = sArrayAll.GetLength(1)
                 ReDim Preserve sArrayAll((Hairetsu.MaxSheetNum - 1), n)
                 sArrayAll(sheetno - 1, n) = "lt" & 1
                 ReDim Preserve sArrayAll(Hairetsu.MaxSheetNum - 1, n + 1)
@@ -303,7 +303,7 @@ Partial Public Class TextWork
             ReDim Preserve Hairetsu.sArrayJ(j + 1)
 
             For sheetno = 1 To Hairetsu.MaxSheetNum
-                n = sArrayAll.GetLength(1) - 1 + 1
+                n = sArrayAll.GetLength(1)
                 ReDim Preserve sArrayAll(Hairetsu.MaxSheetNum - 1, n)
                 sArrayAll(sheetno - 1, n) = "lt" & 9
                 ReDim Preserve sArrayAll(Hairetsu.MaxSheetNum - 1, n + 1)

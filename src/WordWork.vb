@@ -128,16 +128,16 @@ Public Class WordWork
 
                             Tbl_ce = 1
 
-                            ' A missing cell takes its edge from the row above. In row 1 it adds
-                            ' zero width to the previous edge. In column 1 it copies the first
-                            ' edge above. Otherwise GOTO0/GOTO1 scan the row above for the edge
-                            ' matching this row's previous edge (within 0.1) and take the next
-                            ' edge there, or that same edge when it is the last column.
+                            ' A missing cell takes its edge from the row above. In row 1 it keeps
+                            ' the previous edge. In column 1 it copies the first edge above.
+                            ' Otherwise GOTO0/GOTO1 scan the row above for the edge matching this
+                            ' row's previous edge (within 0.1) and take the next edge there, or
+                            ' that same edge when it is the last column.
                             If w = -1 Then
 
                                 If Tbl_rs = 1 Then
 
-                                    Tbl_y(Tbl_rs, Tbl_cs) = Tbl_y(Tbl_rs, Tbl_cs - 1) + 0
+                                    Tbl_y(Tbl_rs, Tbl_cs) = Tbl_y(Tbl_rs, Tbl_cs - 1)
 
                                 Else
 
@@ -350,11 +350,6 @@ GOTO2:
 
                     Next
 
-                Next
-
-                For p = 1 To Tbl_r
-                    For o = 1 To Tbl_colcnt
-                    Next
                 Next
 
                 ReDim stTable(i).stCell((Tbl_r * Tbl_colcnt))
@@ -570,7 +565,7 @@ ExitWhile1:
                     If myFR.RectangleType = Word.WdRectangleType.wdTextRectangle Then
                         For Each myLn In myFR.Lines
                             If k > UBound(HeightBox) Then ReDim Preserve HeightBox(k + LineNotMinCnt)
-                            HeightBox(k) = CStr(myLn.Range.Text)
+                            HeightBox(k) = myLn.Range.Text
                             k = k + 1
                         Next
                     End If
