@@ -415,7 +415,7 @@ Partial Public Class TextWork
             ' Each line is tested on its own, so one cell's lines can be split between two
             ' columns.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = stTable(i).stCell(j).Text(k)
+                Dim moji4 As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
@@ -424,15 +424,15 @@ Partial Public Class TextWork
                     '*************************************************
                     If kk = -1 Then
                         TextPoint(0) = x : TextPoint(1) = y
-                        If aa <> "" Then
-                            acadApp.ActiveDocument.ModelSpace.AddText(aa, TextPoint, TextH)
+                        If moji4 <> "" Then
+                            acadApp.ActiveDocument.ModelSpace.AddText(moji4, TextPoint, TextH)
                         End If
                     Else
                         l = sArrayAll.GetLength(1) - 1
                         ' Queued text entry: "ch", x, y, the fixed fields 1 and 0, then the text
                         ' after an opening double quote with no closing one. An empty line is
                         ' still queued, though it is skipped in model space.
-                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & aa
+                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & moji4
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, l + 1)
                     End If
                     '*************************************************
@@ -440,12 +440,12 @@ Partial Public Class TextWork
                     '*************************************************
                     If kk = -1 Then
                         TextPoint(0) = x : TextPoint(1) = y
-                        If aa <> "" Then
-                            acadApp.ActiveDocument.ModelSpace.AddText(aa, TextPoint, TextH)
+                        If moji4 <> "" Then
+                            acadApp.ActiveDocument.ModelSpace.AddText(moji4, TextPoint, TextH)
                         End If
                     Else
                         l = sArrayAll.GetLength(1) - 1
-                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & aa
+                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & moji4
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, l + 1)
                     End If
                     '*************************************************
@@ -454,19 +454,19 @@ Partial Public Class TextWork
         ElseIf RtrnPtch = -1 Then
             ' With -1, text lines below the limit are dropped.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = stTable(i).stCell(j).Text(k)
+                Dim moji4 As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
                 Else
                     If kk = -1 Then
                         TextPoint(0) = x : TextPoint(1) = y
-                        If aa <> "" Then
-                            acadApp.ActiveDocument.ModelSpace.AddText(aa, TextPoint, TextH)
+                        If moji4 <> "" Then
+                            acadApp.ActiveDocument.ModelSpace.AddText(moji4, TextPoint, TextH)
                         End If
                     Else
                         l = sArrayAll.GetLength(1) - 1
-                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & aa
+                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & moji4
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, l + 1)
                     End If
                 End If
@@ -479,19 +479,19 @@ Partial Public Class TextWork
             xx = x0 + stTable(i).Ptch(stTable(i).stCell(j).stHome.StEdg.X - 1) * MmPerPnt / dScale
             yy = y0 + stTable(i).Hrate(stTable(i).stCell(j).stHome.StEdg.Y - 1) * RowHeight / dScale * -1
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = stTable(i).stCell(j).Text(k)
+                Dim moji4 As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 If y < NgRight Then
                     y = y + NgTop
                     If kk = -1 Then
                         TextPoint(0) = x : TextPoint(1) = y
-                        If aa <> "" Then
-                            acadApp.ActiveDocument.ModelSpace.AddText(aa, TextPoint, TextH)
+                        If moji4 <> "" Then
+                            acadApp.ActiveDocument.ModelSpace.AddText(moji4, TextPoint, TextH)
                         End If
                     Else
                         l = sArrayAll.GetLength(1) - 1
-                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & aa
+                        sArrayAll(kk - 1, l) = "ch " & x & " " & y & " " & 1 & " " & 0 & " " & Chr(34) & moji4
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, l + 1)
                     End If
                 End If
@@ -500,13 +500,13 @@ Partial Public Class TextWork
             ' Any other RtrnPtch draws every line in place, straight into model space, whatever kk
             ' is.
             For k = 0 To UBound(stTable(i).stCell(j).Text)
-                Dim aa As String = stTable(i).stCell(j).Text(k)
+                Dim moji4 As String = stTable(i).stCell(j).Text(k)
                 x = xx
                 y = yy - ((k * RowHeight) + o * RowHeight) / dScale
                 '*************************************************
                 TextPoint(0) = x : TextPoint(1) = y
-                If aa <> "" Then
-                    acadApp.ActiveDocument.ModelSpace.AddText(aa, TextPoint, TextH)
+                If moji4 <> "" Then
+                    acadApp.ActiveDocument.ModelSpace.AddText(moji4, TextPoint, TextH)
                 End If
                 '*************************************************
             Next

@@ -25,7 +25,7 @@ Partial Public Class TextWork
         x0 = Hairetsu.MakeEachText(CInt(num)).Axis.ptX / Hairetsu.dScale - Hairetsu.StrWidth / Hairetsu.dScale / 2
         y0 = Hairetsu.MakeEachText(CInt(num)).Axis.ptY / Hairetsu.dScale * -1 + ((Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp + Hairetsu.StrHeight) / Hairetsu.dScale
 
-        Dim kkk As Double
+        Dim bpYDfrnc As Double
         Dim JoEach As Single
         Dim JoEdgPrpY As Single
 
@@ -166,7 +166,7 @@ Partial Public Class TextWork
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, LastBack + 1)
                     End If
                 ElseIf y2 < JoEach Then
-                    kkk = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
+                    bpYDfrnc = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
                     x3 = x1
                     y3 = JoEach + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                     '上に空白が出来る場合
@@ -183,7 +183,7 @@ Partial Public Class TextWork
                     x1 = x1 + RtrnPtch
                     y2 = y2 + JoEdgPrpY
 
-                    y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
+                    y1 = y2 + bpYDfrnc + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
                     If kk = -1 Then
                         LastBack = UBound(sArrayJ)
@@ -264,11 +264,11 @@ Partial Public Class TextWork
                         ReDim Preserve sArrayAll(MaxSheetNum - 1, LastBack + 1)
                     End If
                 ElseIf y2 < JoEach Then
-                    kkk = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
+                    bpYDfrnc = y2 * -1 - (JoEach - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
 
                     y2 = y2 + JoEdgPrpY
 
-                    y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
+                    y1 = y2 + bpYDfrnc + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
                     If kk = -1 Then
                         LastBack = UBound(sArrayJ)

@@ -23,7 +23,7 @@ Partial Public Class TextWork
         x0 = Hairetsu.MakeEachText(CInt(num)).Axis.ptX / Hairetsu.dScale - Hairetsu.StrWidth / Hairetsu.dScale / 2 + returnPnt(0)
         y0 = Hairetsu.MakeEachText(CInt(num)).Axis.ptY / Hairetsu.dScale * -1 + ((Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp + Hairetsu.StrHeight) / Hairetsu.dScale + returnPnt(1)
 
-        Dim kkk As Double
+        Dim bpYDfrnc As Double
         Dim GyouBuff As Double
         Dim GyouNumber As Double
 
@@ -188,7 +188,7 @@ Partial Public Class TextWork
                         ReDim Preserve sArrayAll(Hairetsu.MaxSheetNum - 1, kr + 1)
                     End If
                 ElseIf y2 < GyouBuff Then
-                    kkk = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
+                    bpYDfrnc = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
                     x3 = x1
                     y3 = GyouBuff + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                     '上に空白が出来る場合
@@ -210,7 +210,7 @@ Partial Public Class TextWork
                     y1 = y2 + GyouNumber
                     y2 = y2 + GyouNumber
 
-                    y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
+                    y1 = y2 + bpYDfrnc + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
                     If kk = -1 Then
                         StartPoint(0) = x1
@@ -258,7 +258,7 @@ Partial Public Class TextWork
             ElseIf RtrnPtch = -1 Then
                 If Not (y1 < GyouBuff) Then
                     If y2 < GyouBuff Then
-                        kkk = y2 * -1 - GyouBuff * -1
+                        bpYDfrnc = y2 * -1 - GyouBuff * -1
                         x3 = x1
                         y3 = GyouBuff + Hairetsu.RowHeight * sUpBmExtndPrp / Hairetsu.dScale
                         If kk = -1 Then
@@ -316,12 +316,12 @@ Partial Public Class TextWork
                         ReDim Preserve sArrayAll(Hairetsu.MaxSheetNum - 1, kr + 1)
                     End If
                 ElseIf y2 < GyouBuff Then
-                    kkk = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
+                    bpYDfrnc = y2 * -1 - (GyouBuff - Hairetsu.RowHeight * 0.25 / Hairetsu.dScale) * -1
 
                     y1 = y2 + GyouNumber
                     y2 = y2 + GyouNumber
 
-                    y1 = y2 + kkk + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
+                    y1 = y2 + bpYDfrnc + (Hairetsu.RowHeight - Hairetsu.StrHeight) / sExtndPrp / Hairetsu.dScale + Hairetsu.StrHeight / Hairetsu.dScale
                     x2 = x1
                     If kk = -1 Then
                         StartPoint(0) = x1

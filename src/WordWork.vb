@@ -74,7 +74,7 @@ Public Class WordWork
         Dim Tbl_c_cnt As Integer
         Dim Tbl_r_cnt As Integer
         Dim Tbl_cs_cnt As Integer
-        Dim ColMax As Integer
+        Dim ColMin As Integer
         Dim intTemp As Integer
         Dim FlgOut As Integer
         Dim str As String
@@ -130,9 +130,9 @@ Public Class WordWork
 
                             ' A missing cell takes its edge from the row above. In row 1 it keeps
                             ' the previous edge. In column 1 it copies the first edge above.
-                            ' Otherwise GOTO0/GOTO1 scan the row above for the edge matching this
-                            ' row's previous edge (within 0.1) and take the next edge there, or
-                            ' that same edge when it is the last column.
+                            ' Otherwise MatchAbove/ScanAbove scan the row above for the edge
+                            ' matching this row's previous edge (within 0.1) and take the next
+                            ' edge there, or that same edge when it is the last column.
                             If w = -1 Then
 
                                 If Tbl_rs = 1 Then
@@ -148,19 +148,19 @@ Public Class WordWork
                                         ' row.
                                         If Tbl_y(Tbl_rs - 1, 1) > 9000000 Then
                                             Tbl_colcnt = 1
-                                            GoTo GOTO2
+                                            GoTo ReadCellText
                                         Else
                                             Tbl_y(Tbl_rs, Tbl_cs) = Tbl_y(Tbl_rs - 1, 1)
-                                            GoTo GOTO2
+                                            GoTo ReadCellText
                                         End If
 
                                     Else
 
-                                        GoTo GOTO1
+                                        GoTo ScanAbove
 
                                     End If
 
-GOTO0:
+MatchAbove:
 
                                     If Math.Abs((Tbl_y(Tbl_rs, Tbl_cs - 1) - Tbl_y(Tbl_rs - 1, Tbl_ce))) < 0.1 Then
 
@@ -169,10 +169,10 @@ GOTO0:
                                             If Tbl_y(Tbl_rs - 1, Tbl_ce) > 9000000 Then
                                                 Tbl_y(Tbl_rs, Tbl_cs) = 0
                                                 Tbl_colcnt = 1
-                                                GoTo GOTO2
+                                                GoTo ReadCellText
                                             Else
                                                 Tbl_y(Tbl_rs, Tbl_cs) = Tbl_y(Tbl_rs - 1, Tbl_ce)
-                                                GoTo GOTO2
+                                                GoTo ReadCellText
                                             End If
 
                                         Else
@@ -180,10 +180,10 @@ GOTO0:
                                             If Tbl_y(Tbl_rs - 1, Tbl_ce + 1) > 9000000 Then
                                                 Tbl_y(Tbl_rs, Tbl_cs) = 0
                                                 Tbl_colcnt = 1
-                                                GoTo GOTO2
+                                                GoTo ReadCellText
                                             Else
                                                 Tbl_y(Tbl_rs, Tbl_cs) = Tbl_y(Tbl_rs - 1, Tbl_ce + 1)
-                                                GoTo GOTO2
+                                                GoTo ReadCellText
                                             End If
 
                                         End If
@@ -192,10 +192,10 @@ GOTO0:
 
                                     Tbl_ce = Tbl_ce + 1
 
-GOTO1:
+ScanAbove:
 
                                     If Tbl_ce <= Tbl_c Then
-                                        GoTo GOTO0
+                                        GoTo MatchAbove
                                     End If
 
                                 End If
@@ -219,7 +219,7 @@ GOTO1:
                                 End If
                             End If
 
-GOTO2:
+ReadCellText:
 
                             Tbl_cinfo(Tbl_rs, Tbl_cs) = myTbl.Cell(Tbl_rs, Tbl_cs).Range.Text
 
@@ -271,18 +271,17 @@ GOTO2:
 
                 ReDim stTable(i).Hrate(Tbl_r - 1 + 1)
 
-                ' Repeatedly takes the smallest remaining edge (ColMax holds the minimum), so
-                ' Tbl_Col ends sorted ascending. Ptch gets 0 followed by every edge: edges 50, 80,
-                ' 100 give Ptch = 0, 50, 80, 100.
+                ' Repeatedly takes the smallest remaining edge, so Tbl_Col ends sorted ascending.
+                ' Ptch gets 0 followed by every edge: edges 50, 80, 100 give Ptch = 0, 50, 80, 100.
                 For Tbl_rs = 0 To Tbl_colcnt - 1
-                    ColMax = 1000000
+                    ColMin = 1000000
                     For Each n In ColList
-                        If n < ColMax Then
-                            ColMax = n
+                        If n < ColMin Then
+                            ColMin = n
                         End If
                     Next
-                    Tbl_Col(Tbl_rs) = ColMax
-                    ColList.Remove(ColMax)
+                    Tbl_Col(Tbl_rs) = ColMin
+                    ColList.Remove(ColMin)
                     If Tbl_rs = 0 Then
                         stTable(i).Ptch(Tbl_rs) = 0
                     Else
