@@ -269,7 +269,7 @@ ReadCellText:
 
                 ReDim stTable(i).Ptch(Tbl_colcnt)
 
-                ReDim stTable(i).Hrate(Tbl_r - 1 + 1)
+                ReDim stTable(i).Hrate(Tbl_r)
 
                 ' Repeatedly takes the smallest remaining edge, so Tbl_Col ends sorted ascending.
                 ' Ptch gets 0 followed by every edge: edges 50, 80, 100 give Ptch = 0, 50, 80, 100.
